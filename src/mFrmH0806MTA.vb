@@ -508,6 +508,8 @@ Public Class mFrmH0806MTA
             .ShowDialog()
 
 
+            ' Mono ignores Close on a disabled form.
+            Me.Enabled = True
             Me.Close()
 
         End With

@@ -193,9 +193,20 @@ Namespace Frmプリント範囲
                     cbo.Items.Add(row("CD").ToString & " " & row("NM").ToString)
                 Next
             Next
-            AddHandler cbo店舗From.SelectedIndexChanged, Sub() txt店舗From.Text = gdtbTenpo.Rows(cbo店舗From.SelectedIndex)("CD").ToString
-            AddHandler cbo店舗To.SelectedIndexChanged, Sub() txt店舗To.Text = gdtbTenpo.Rows(cbo店舗To.SelectedIndex)("CD").ToString
-            AddHandler txt店舗To.TextChanged, Sub() lbl店舗NmTo.Text = fnc店舗名(txt店舗To.Text)
+            AddHandler cbo店舗From.SelectedIndexChanged, Sub() If cbo店舗From.SelectedIndex >= 0 Then txt店舗From.Text = gdtbTenpo.Rows(cbo店舗From.SelectedIndex)("CD").ToString
+            AddHandler cbo店舗To.SelectedIndexChanged, Sub() If cbo店舗To.SelectedIndex >= 0 Then txt店舗To.Text = gdtbTenpo.Rows(cbo店舗To.SelectedIndex)("CD").ToString
+            AddHandler txt店舗From.TextChanged, Sub() sub店舗_Select(txt店舗From, cbo店舗From)
+            AddHandler txt店舗To.TextChanged, Sub()
+                                                 sub店舗_Select(txt店舗To, cbo店舗To)
+                                                 lbl店舗NmTo.Text = fnc店舗名(txt店舗To.Text)
+                                             End Sub
+        End Sub
+
+        ''' <summary>Selects the box's store in its list, or nothing when the code is not a store.</summary>
+        Private Sub sub店舗_Select(txt As TextBox, cbo As ComboBox)
+            Dim row As DataRow = gdtbTenpo.Rows.Find(CInt(Val(txt.Text)))
+            Dim intIdx As Integer = If(row Is Nothing, -1, gdtbTenpo.Rows.IndexOf(row))
+            If cbo.SelectedIndex <> intIdx Then cbo.SelectedIndex = intIdx
         End Sub
 
         Private Function fnc店舗名(strCd As String) As String
@@ -229,9 +240,11 @@ Namespace Frmプリント範囲
                 intX += intWidth + 4
                 If intI = C_店舗 Then
                     cbo店舗From.SetBounds(intX, .mintPosY, 150, 24) : Controls.Add(cbo店舗From)
+                    cbo店舗From.TabIndex = .mintIndex * 10 + 1
                     intX += 154
                 ElseIf intI = C_日付 Then
                     cbo日付From.SetBounds(intX, .mintPosY, 22, 24) : Controls.Add(cbo日付From)
+                    cbo日付From.TabIndex = .mintIndex * 10 + 1
                     AddHandler cbo日付From.ValueChanged, Sub() txt日付From.Text = cbo日付From.Value.ToString("yyyy/MM/dd")
                     intX += 26
                 End If
@@ -244,6 +257,7 @@ Namespace Frmプリント範囲
                     intX += intWidth + 4
                     If intI = C_店舗 Then
                         cbo店舗To.SetBounds(intX, .mintPosY, 150, 24) : Controls.Add(cbo店舗To)
+                        cbo店舗To.TabIndex = .mintIndex * 10 + 6
                         lbl店舗NmTo.SetBounds(intX + 154, .mintPosY + 3, 120, 20) : Controls.Add(lbl店舗NmTo)
                     End If
                 ElseIf .mintNoteFlag = 1 Then
@@ -262,6 +276,8 @@ Namespace Frmプリント範囲
             If Not dic.TryGetValue(intI, txt) Then txt = New TextBox : dic(intI) = txt
             txt.SetBounds(intX, gudt項目Data(intI).mintPosY, intWidth, 24)
             txt.MaxLength = gudt項目Data(intI).mintNnsMaxByte
+            txt.TabIndex = gudt項目Data(intI).mintIndex * 10 + If(blnTo, 5, 0)
+            txt.TabStop = gudt項目Data(intI).mintTabStop = 1
             mstrInit(txt) = fnc初期値(intI, blnTo)
             Dim strCommand As String = ""
             If Not blnTo AndAlso gudtCommandData IsNot Nothing AndAlso intI <= UBound(gudtCommandData) Then

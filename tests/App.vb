@@ -17,6 +17,7 @@ Friend Module App
                                 mfrmMain = New mFrmH0806MTA
                                 Application.Run(mfrmMain)
                             End Sub)
+        AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf subStop
         mthrUi.SetApartmentState(ApartmentState.STA)
         mthrUi.IsBackground = True
         mthrUi.Start()
@@ -27,6 +28,12 @@ Friend Module App
         Loop
         ' The runner's own arguments reach the program as its command line: the store box takes them.
         Run(Sub() gFrmプリント範囲.txt店舗From.Text = "0")
+    End Sub
+
+    ''' <summary>Ends the program with F1 before the runner unloads the tests.</summary>
+    Private Sub subStop(sender As Object, e As EventArgs)
+        If gFrmプリント範囲 IsNot Nothing Then gFrmプリント範囲.BeginInvoke(Sub() mfrmMain.gFrmプリント範囲_Out(1))
+        mthrUi.Join(10000)
     End Sub
 
     ''' <summary>Runs act on the UI thread and waits for it.</summary>
