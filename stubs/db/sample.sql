@@ -1,5 +1,7 @@
 -- Sample data for the stand-in database: company 1, two stores, three suppliers (closing at month
--- end; on the 20th with tax kind 1; on the 10th and 25th), slips from October to December 2026.
+-- end; on the 20th with tax kind 1; on the 10th and 25th), slips from October to December 2026. Store 1
+-- settles its October account with supplier 300 in full, so that supplier stands at 0 there and has
+-- no slips later: the ledger's 取引有のみ choice leaves it out, 全て keeps it.
 INSERT INTO TENPO VALUES (1, 1, '本店'), (1, 2, '駅前店');
 INSERT INTO SIIRE (KAISYA, CD, NM, KANA, TAXKUBN, TAXCOMP, SIME1, SIME2) VALUES
     (1, 100, '山田食品', 'ﾔﾏﾀﾞｼｮｸﾋﾝ', 0, 0, 99, 0),
@@ -50,7 +52,9 @@ INSERT INTO KA_MEISAI (KAISYA, TENPO, SIIRECD, SDATE, DENP, SEQ, GYO, KUBN, SIIR
     (1, 2, 300, 20261112, 4102, 1, 0, 1, 9000, 0, 900, 0, 0, ''),
     (1, 2, 300, 20261128, 4103, 1, 0, 1, 4000, 0, 400, 0, 0, ''),
     (1, 2, 300, 20261209, 4201, 1, 0, 1, 6000, 0, 600, 0, 0, ''),
-    (1, 2, 300, 20261211, 4202, 1, 0, 21, 1000, 0, 0, 0, 0, '');
+    (1, 2, 300, 20261211, 4202, 1, 0, 21, 1000, 0, 0, 0, 0, ''),
+    (1, 1, 300, 20261005, 4001, 1, 0, 1, 5000, 0, 500, 0, 0, ''),
+    (1, 1, 300, 20261028, 4002, 1, 0, 31, 0, 0, 0, 0, 5500, '10月分振込');
 
 INSERT INTO KA_SITZM (KAISYA, TENPO, SIIRECD, SDATE, DENP, SEQ, KUBN, GYO, JAN, BUMON, KOSU, SIIRE, HENPIN, TAXNO_D, TAXRATE_D, OUTDKEI) VALUES
     (1, 1, 100, 20261015, 1001, 1, 1, 1, 4901000000011, 10, 50, 50000, 0, 1, 10, 55000),
@@ -69,4 +73,5 @@ INSERT INTO KA_SITZM (KAISYA, TENPO, SIIRECD, SDATE, DENP, SEQ, KUBN, GYO, JAN, 
     (1, 2, 300, 20261103, 4101, 1, 1, 1, 0, 10, 7, 7000, 0, 1, 10, 7700),
     (1, 2, 300, 20261112, 4102, 1, 1, 1, 0, 20, 9, 9000, 0, 1, 10, 9900),
     (1, 2, 300, 20261128, 4103, 1, 1, 1, 0, 10, 4, 4000, 0, 1, 10, 4400),
-    (1, 2, 300, 20261209, 4201, 1, 1, 1, 4901000000028, 10, 2, 6000, 0, 1, 10, 6600);
+    (1, 2, 300, 20261209, 4201, 1, 1, 1, 4901000000028, 10, 2, 6000, 0, 1, 10, 6600),
+    (1, 1, 300, 20261005, 4001, 1, 1, 1, 0, 20, 5, 5000, 0, 1, 10, 5500);
