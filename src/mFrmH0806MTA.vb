@@ -157,7 +157,7 @@ Public Class mFrmH0806MTA
     ''' separator.
     ''' </summary>
     Private mstr画面定義_File As String = "\INI\H0806MTA_買掛元帳.xml"
-    Private mstrXml画面定義_File As String
+    Friend mstrXml画面定義_File As String
     Private Shift_JIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
     Public mXml画面定義 As XmlData = Nothing
     Private serializer As New System.Xml.Serialization.XmlSerializer(GetType(XmlData))

@@ -58,6 +58,7 @@ Friend Module App
                 Dim answer As Action(Of Form) = answers(intNext)
                 intNext += 1
                 lstTitle.Add(frmTop.Text)
+                Thread.Sleep(300)
                 frmTop.Invoke(Sub() answer(frmTop))
                 Do While fncTop() Is frmTop
                     Thread.Sleep(50)
