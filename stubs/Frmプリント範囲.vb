@@ -249,8 +249,8 @@ Namespace Frmプリント範囲
                     intX += 26
                 End If
                 If .mintToTxtFlag = 1 Then
-                    lbl店舗から.Text = "～"
-                    Dim lblKara As Label = If(intI = C_店舗, lbl店舗から, New Label With {.Text = "～"})
+                    Dim lblKara As Label = If(intI = C_店舗, lbl店舗から, New Label)
+                    lblKara.Text = "～"
                     lblKara.SetBounds(intX, .mintPosY + 3, 24, 20) : Controls.Add(lblKara)
                     intX += 28
                     sub箱_Layout(intI, 2 * intI, True, intX, intWidth)

@@ -13,14 +13,18 @@ Friend Module App
     ''' <summary>Starts the program (Load, Shown, the print-range screen) unless it runs already.</summary>
     Public Sub Start()
         If mthrUi IsNot Nothing Then Return
+        ' The program's module (and the forms it holds) is first touched by Load, on the UI thread.
+        Dim evtLoaded As New ManualResetEvent(False)
         mthrUi = New Thread(Sub()
                                 mfrmMain = New mFrmH0806MTA
+                                AddHandler mfrmMain.Load, Sub() evtLoaded.Set()
                                 Application.Run(mfrmMain)
                             End Sub)
         AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf subStop
         mthrUi.SetApartmentState(ApartmentState.STA)
         mthrUi.IsBackground = True
         mthrUi.Start()
+        If Not evtLoaded.WaitOne(60000) Then Throw New TimeoutException("the program did not load")
         Dim dtmLimit As Date = Now.AddSeconds(60)
         Do Until gFrmプリント範囲 IsNot Nothing AndAlso gFrmプリント範囲.IsHandleCreated AndAlso gFrmプリント範囲.txt仕入先From.Parent IsNot Nothing
             If Now > dtmLimit Then Throw New TimeoutException("the print-range screen did not open")
@@ -63,6 +67,8 @@ Friend Module App
                 Do While fncTop() Is frmTop
                     Thread.Sleep(50)
                 Loop
+                ' A message box is never disposed; left to the finalizer it fails once the program has ended.
+                gFrmプリント範囲.BeginInvoke(Sub() frmTop.Dispose())
             End If
             Thread.Sleep(50)
         Loop
