@@ -384,7 +384,10 @@ Namespace Frmプリント範囲
                 btn.Text = "OK" : btn.DialogResult = DialogResult.OK : btn.SetBounds(196, 8, 56, 26)
                 frm.Controls.AddRange({txt, btn})
                 frm.AcceptButton = btn
-                If frm.ShowDialog(Me) <> DialogResult.OK OrElse Not IsNumeric(txt.Text) Then Return False
+                Dim ctlActive As Control = ActiveControl
+                Dim res As DialogResult = frm.ShowDialog(Me)
+                If ctlActive IsNot Nothing Then ctlActive.Focus()
+                If res <> DialogResult.OK OrElse Not IsNumeric(txt.Text) Then Return False
                 lng担当者 = CLng(txt.Text)
                 Return True
             End Using
