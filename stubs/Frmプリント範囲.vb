@@ -183,6 +183,14 @@ Namespace Frmプリント範囲
             RaiseEvent Frmプリント範囲_Disp_New_Go()
         End Sub
 
+        ''' <summary>Disposes the windows it owns (under Mono each message box), so no finalizer of theirs runs after the program ends.</summary>
+        Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
+            For Each frm As Form In OwnedForms
+                frm.Dispose()
+            Next
+            MyBase.OnFormClosed(e)
+        End Sub
+
         ''' <summary>The stores of the settings' company into gdtbTenpo and both store lists.</summary>
         Private Sub sub店舗_Load()
             gdtbTenpo = mcnnMate.Table("SELECT CD, NM FROM TENPO WHERE KAISYA = @p0 ORDER BY CD", CInt(Val(gobjCommDB.Xml初期設定.Xml会社)))

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Shift+F1 and F1 as a user presses them, on a copy of the program of its own on a display of its own
+''' A message box, Shift+F1 and F1 as a user meets them, on a copy of the program of its own on a display of its own
 ''' (F1 ends the program, so not the one the other tests share).
 ''' </summary>
 Public Class EndTests
@@ -20,14 +20,15 @@ Public Class EndTests
         End Using
     End Function
 
-    ''' <summary>Waits for the print-range screen and gives it the keyboard.</summary>
-    Private Sub subFocus()
-        Dim strWin As String = fncXdotool("search --sync --onlyvisible --name ""^ $""").Split(CChar(vbLf))(0)
+    ''' <summary>Waits for the top window named strName (the print-range screen's is " ") and gives it the keyboard.</summary>
+    Private Function fncFocus(Optional strName As String = " ") As String
+        Dim strWin As String = fncXdotool("search --sync --maxdepth 1 --onlyvisible --name ""^" & strName & "$""").Split(CChar(vbLf))(0)
         fncXdotool("windowfocus --sync " & strWin)
-    End Sub
+        Return strWin
+    End Function
 
     <Fact>
-    Public Sub Operator_change_then_F1_ends_the_program_and_saves_the_operator()
+    Public Sub Message_box_and_operator_change_then_F1_ends_the_program_cleanly_and_saves_the_operator()
         Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "H0806MTA_EndTests")
         If IO.Directory.Exists(strDir) Then IO.Directory.Delete(strDir, True)
         IO.Directory.CreateDirectory(IO.Path.Combine(strDir, "INI"))
@@ -40,14 +41,27 @@ Public Class EndTests
             mstrDisplay = ":" & xvfb.StandardOutput.ReadLine().Trim()
             Using p As Diagnostics.Process = fncRun("mono", "H0806MTA.exe", strDir)
                 Try
-                    subFocus()
+                    ' A supplier range with no supplier: F8 stops with a message box, answered with OK.
+                    Dim strWin As String = fncFocus()
+                    Threading.Thread.Sleep(1000)
+                    fncXdotool("mousemove --window " & strWin & " 240 302 click 1")
+                    fncXdotool("key ctrl+a")
+                    fncXdotool("type 500")
+                    fncXdotool("key Tab ctrl+a")
+                    fncXdotool("type 600")
+                    fncXdotool("key Tab F8")
+                    fncFocus("H0806MTA")
+                    fncXdotool("key Return")
+                    ' The user clicks back into the screen (the 仕入先 From box, at 220,293 in the definition).
+                    fncXdotool("mousemove --window " & fncFocus() & " 240 302 click 1")
                     fncXdotool("key shift+F1")
                     Threading.Thread.Sleep(2000)
                     fncXdotool("type 42")
                     fncXdotool("key Return")
-                    subFocus()
+                    fncFocus()
                     fncXdotool("key F1")
                     Assert.True(p.WaitForExit(30000))
+                    Assert.Equal(0, p.ExitCode)
                 Finally
                     If Not p.HasExited Then p.Kill()
                     xvfb.Kill()
