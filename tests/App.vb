@@ -65,6 +65,7 @@ Friend Module App
                 Thread.Sleep(300)
                 frmTop.Invoke(Sub() answer(frmTop))
                 Do While fncTop() Is frmTop
+                    If Now > dtmLimit Then Throw New TimeoutException("the answer did not close " & frmTop.Text)
                     Thread.Sleep(50)
                 Loop
                 ' A message box is never disposed; left to the finalizer it fails once the program has ended.

@@ -22,7 +22,12 @@ Public Class EndTests
 
     ''' <summary>Waits for the top window named strName (the print-range screen's is " ") and gives it the keyboard.</summary>
     Private Function fncFocus(Optional strName As String = " ") As String
-        Dim strWin As String = fncXdotool("search --sync --maxdepth 1 --onlyvisible --name ""^" & strName & "$""").Split(CChar(vbLf))(0)
+        ' A search that meets a window as it goes away stops with BadWindow and finds nothing: it is run again.
+        Dim strWin As String = ""
+        For intTry As Integer = 1 To 10
+            strWin = fncXdotool("search --sync --maxdepth 1 --onlyvisible --name ""^" & strName & "$""").Split(CChar(vbLf))(0)
+            If strWin <> "" Then Exit For
+        Next
         fncXdotool("windowfocus --sync " & strWin)
         Return strWin
     End Function
