@@ -1761,7 +1761,7 @@ Public Class mFrmH0806MTA
             col_key_value(3) = CInt(dROW("GDENP"))
             col_key_value(4) = CInt(2) '0:前残　1:明細　2：伝票計
             col_key_value(5) = CInt(dROW("GSEQ"))
-            col_key_value(6) = CInt(0)
+            col_key_value(6) = CInt(dROW("GGYO"))
 
             '検索されたROWの取得を行う
             Dim findRow As DataRow
@@ -2214,7 +2214,7 @@ Public Class mFrmH0806MTA
         ' seven progress steps: delete, insert, opening balances, slip totals, tax breakdown, slip
         ' lines (only when line printing is on), and finally sorting with optional removal of idle
         ' suppliers. mdecRec_Cnt ends as the final row count, and 0 means there is nothing to
-        ' output.
+        ' output. A failed query stops the collection there with mdecRec_Cnt 0.
         Dim intIndex As Integer
         Dim intRecCnt As Integer
         Dim intTenpo As Integer
@@ -2288,6 +2288,7 @@ Public Class mFrmH0806MTA
                     '=== 20200403 ===
 
                     Call sub前残高取得()
+                    If mdecRec_Cnt = 0 Then Exit Sub
 
                     .CntFP.mcntFPintPbar(INT_PARA_1) = 4
                     .CntFP.cntsubFP_Disp(C_F即印刷)
@@ -2296,11 +2297,12 @@ Public Class mFrmH0806MTA
                     '=== 20200403 ===
 
                     Call sub伝票合計取得()
+                    If mdecRec_Cnt = 0 Then Exit Sub
                     .CntFP.mcntFPintPbar(INT_PARA_1) = 5
                     .CntFP.cntsubFP_Disp(C_F即印刷)
                     .CntFP.Refresh()
 
-                    Call fnc買掛税率別取得()
+                    If fnc買掛税率別取得() = False Then Exit Sub
 
                     .CntFP.mcntFPintPbar(INT_PARA_1) = 6
                     .CntFP.cntsubFP_Disp(C_F即印刷)
@@ -2310,6 +2312,7 @@ Public Class mFrmH0806MTA
 
                     If gblnItem = True Then
                         Call sub伝票明細取得()
+                        If mdecRec_Cnt = 0 Then Exit Sub
                     End If
                     .CntFP.mcntFPintPbar(INT_PARA_1) = 7
                     .CntFP.cntsubFP_Disp(C_F即印刷)
@@ -3303,9 +3306,9 @@ Public Class mFrmH0806MTA
     End Sub
 
     ''' <summary>
-    ''' Sets the store filter shared by every query. A range of 0 to 99999 or more means all stores,
-    ''' so no condition is added. A terminal bound to one store (gintIni処理店舗 other than 99999)
-    ''' always filters on that store.
+    ''' Sets the store filter shared by every query, up to gintTenpo_E (the From store when the To box
+    ''' is hidden). A range of 0 to 99999 or more means all stores, so no condition is added. A
+    ''' terminal bound to one store (gintIni処理店舗 other than 99999) always filters on that store.
     ''' </summary>
     Private Sub sub買掛売掛明細_共通項目作成()
 
@@ -3314,12 +3317,12 @@ Public Class mFrmH0806MTA
             '   出力指定項目がある場合、条件を生成する 1.店舗-2
             If gudt項目Data(C_店舗).mintFlag = INT_PARA_1 Then
                 If gintIni処理店舗 = 99999 Then
-                    If CLng(gFrmプリント範囲.txt店舗From.Text) = 0 And CLng(gFrmプリント範囲.txt店舗To.Text) >= 99999 Then
+                    If CLng(gFrmプリント範囲.txt店舗From.Text) = 0 And gintTenpo_E >= 99999 Then
                         .gPara基本(2).blnWhereFlag = False
                     Else
                         .gPara基本(2).blnWhereFlag = True
                         .gPara基本(2).lngFrom = CLng(gFrmプリント範囲.txt店舗From.Text)
-                        .gPara基本(2).lngTo = CLng(gFrmプリント範囲.txt店舗To.Text)
+                        .gPara基本(2).lngTo = gintTenpo_E
                     End If
                 Else
                     .gPara基本(2).blnWhereFlag = True

@@ -39,7 +39,7 @@ Public Class CsvTests
     End Sub
 
     <Fact>
-    Public Sub Store_totals_sum_the_stores_balances_and_merge_their_slips_by_date()
+    Public Sub Store_totals_sum_the_stores_balances_and_merge_their_slips_and_one_chosen_store_filters_alone()
         Dim strLines() As String = fncCSV(Sub()
                                               subPeriod("2026/12/01", "2026/12/16")
                                               gFrmプリント範囲.chk1_1.Checked = False
@@ -58,6 +58,23 @@ Public Class CsvTests
                           End Sub)
         Assert.Equal("1/100 1/200 2/100 2/300", fncGroups(strLines))
         Assert.DoesNotContain(strLines, Function(s) s.Contains(",明細,"))
+
+        ' Slip 5101 of both stores, each at line 1, merges into one store-total slip.
+        strLines = fncCSV(Sub() subPeriod("2027/01/01", "2027/01/31"))
+        Assert.Contains(",店舗合計,100,山田食品,伝票計,20270112,5101,1,仕入,,10000,0,1000,0,0,71770,,", strLines)
+
+        ' Store mode 3 (one store, the To box hidden with the own store 1 in it): store 2 alone.
+        Try
+            strLines = fncCSV(Sub()
+                                  gintSyoiTenpo = 3
+                                  App.mfrmMain.gFrmプリント範囲_Disp_New_Go()
+                                  gFrmプリント範囲.txt店舗From.Text = "2"
+                                  subPeriod("2026/12/01", "2026/12/16")
+                              End Sub)
+            Assert.Equal("2/100 2/300 /100 /300", fncGroups(strLines))
+        Finally
+            App.Run(AddressOf RangeTests.subStoreRange)
+        End Try
     End Sub
 
     <Fact>

@@ -80,13 +80,20 @@ Public Class RangeTests
                             Assert.False(.txt店舗To.Visible)
                             Assert.Equal("1 本店", .cbo店舗From.Text)
                         Finally
-                            gintSyoiTenpo = 2
-                            App.mfrmMain.gFrmプリント範囲_Disp_New_Go()
-                            .txt店舗To.Visible = True : .cbo店舗To.Visible = True
-                            .lbl店舗から.Visible = True : .lbl店舗NmTo.Visible = True
-                            .txt店舗From.Text = "0" : .txt店舗To.Text = "99999"
+                            subStoreRange()
                         End Try
                     End With
                 End Sub)
+    End Sub
+
+    ''' <summary>Puts the sample's store mode 2 (a range, all stores) back on the screen.</summary>
+    Friend Shared Sub subStoreRange()
+        With gFrmプリント範囲
+            gintSyoiTenpo = 2
+            App.mfrmMain.gFrmプリント範囲_Disp_New_Go()
+            .txt店舗To.Visible = True : .cbo店舗To.Visible = True
+            .lbl店舗から.Visible = True : .lbl店舗NmTo.Visible = True
+            .txt店舗From.Text = "0" : .txt店舗To.Text = "99999"
+        End With
     End Sub
 End Class

@@ -2,6 +2,7 @@
 -- end; on the 20th with tax kind 1; on the 10th and 25th), slips from October to December 2026. Store 1
 -- settles its October account with supplier 300 in full, so that supplier stands at 0 there and has
 -- no slips later: the ledger's 取引有のみ choice leaves it out, 全て keeps it.
+-- In January 2027 both stores have a slip 5101 from supplier 100 on the same day, each at line 1.
 INSERT INTO TENPO VALUES (1, 1, '本店'), (1, 2, '駅前店');
 INSERT INTO SIIRE (KAISYA, CD, NM, KANA, TAXKUBN, TAXCOMP, SIME1, SIME2) VALUES
     (1, 100, '山田食品', 'ﾔﾏﾀﾞｼｮｸﾋﾝ', 0, 0, 99, 0),
@@ -54,7 +55,9 @@ INSERT INTO KA_MEISAI (KAISYA, TENPO, SIIRECD, SDATE, DENP, SEQ, GYO, KUBN, SIIR
     (1, 2, 300, 20261209, 4201, 1, 0, 1, 6000, 0, 600, 0, 0, ''),
     (1, 2, 300, 20261211, 4202, 1, 0, 21, 1000, 0, 0, 0, 0, ''),
     (1, 1, 300, 20261005, 4001, 1, 0, 1, 5000, 0, 500, 0, 0, ''),
-    (1, 1, 300, 20261028, 4002, 1, 0, 31, 0, 0, 0, 0, 5500, '10月分振込');
+    (1, 1, 300, 20261028, 4002, 1, 0, 31, 0, 0, 0, 0, 5500, '10月分振込'),
+    (1, 1, 100, 20270112, 5101, 1, 1, 1, 6000, 0, 600, 0, 0, ''),
+    (1, 2, 100, 20270112, 5101, 1, 1, 1, 4000, 0, 400, 0, 0, '');
 
 INSERT INTO KA_SITZM (KAISYA, TENPO, SIIRECD, SDATE, DENP, SEQ, KUBN, GYO, JAN, BUMON, KOSU, SIIRE, HENPIN, TAXNO_D, TAXRATE_D, OUTDKEI) VALUES
     (1, 1, 100, 20261015, 1001, 1, 1, 1, 4901000000011, 10, 50, 50000, 0, 1, 10, 55000),
