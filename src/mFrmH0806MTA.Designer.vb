@@ -26,7 +26,7 @@ Partial Class mFrmH0806MTA
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
-        Me.ClientSize = New System.Drawing.Size(104, C_得意先F)
+        Me.ClientSize = New System.Drawing.Size(104, 19)
         Me.ControlBox = False
         Me.Enabled = False
         Me.ForeColor = System.Drawing.Color.White

@@ -98,8 +98,6 @@ Public Class mFrmH0806MTA
 
     ''' <summary>
     ''' From and To control numbers are 2n minus 1 and 2n for item n, and Lost receives these in e.
-    ''' The same values also serve as field indexes and message numbers, so they cannot be
-    ''' renumbered freely.
     ''' </summary>
     Private Const C_店舗F As Integer = 1
     Private Const C_年月F As Integer = 3
@@ -476,8 +474,8 @@ Public Class mFrmH0806MTA
                 .mcntFPcolBColor(17) = Color.LightGray
                 .mcntFPcolFColor(17) = Color.Black
 
-                ' Copies the enabled state of keys 1 to 24, with C_クラスT used as a count.
-                For intCnt = 1 To C_クラスT
+                ' Copies the enabled state of keys 1 to 24.
+                For intCnt = 1 To 24
                     .Fkey(intCnt) = .mcntFPintF_FUNC(intCnt)
                 Next
 
@@ -815,21 +813,19 @@ Public Class mFrmH0806MTA
             .mstrHeaderNm16 = strData(16)
             .mstrHeaderNm17 = strData(17)
 
-            ' From field 18 on, the indexes are written with the C_...F/T constants, whose values
-            ' run from 18 to 30 and act purely as numbers.
-            .mstrHeaderNm18 = strData(C_商品T)
-            .mstrHeaderNm19 = strData(C_得意先F)
-            .mstrHeaderNm20 = strData(C_得意先T)
-            .mstrHeaderNm21 = strData(C_担当者F)
-            .mstrHeaderNm22 = strData(C_担当者T)
-            .mstrHeaderNm23 = strData(C_クラスF)
-            .mstrHeaderNm24 = strData(C_クラスT)
-            .mstrHeaderNm25 = strData(C_委託F)
-            .mstrHeaderNm26 = strData(C_委託T)
-            .mstrHeaderNm27 = strData(C_レポートF)
-            .mstrHeaderNm28 = strData(C_レポートT)
-            .mstrHeaderNm29 = strData(C_レジF)
-            .mstrHeaderNm30 = strData(C_レジT)
+            .mstrHeaderNm18 = strData(18)
+            .mstrHeaderNm19 = strData(19)
+            .mstrHeaderNm20 = strData(20)
+            .mstrHeaderNm21 = strData(21)
+            .mstrHeaderNm22 = strData(22)
+            .mstrHeaderNm23 = strData(23)
+            .mstrHeaderNm24 = strData(24)
+            .mstrHeaderNm25 = strData(25)
+            .mstrHeaderNm26 = strData(26)
+            .mstrHeaderNm27 = strData(27)
+            .mstrHeaderNm28 = strData(28)
+            .mstrHeaderNm29 = strData(29)
+            .mstrHeaderNm30 = strData(30)
         End With
     End Sub
 
@@ -852,27 +848,27 @@ Public Class mFrmH0806MTA
             .mblnchkNm3Flag = strData(15)
             .mintchkNm3_X = strData(16)
             .mintchkNm3_Y = strData(17)
-            .mstrchkNm3 = strData(C_商品T)
-            .mblnchkNm4Flag = strData(C_得意先F)
-            .mintchkNm4_X = strData(C_得意先T)
-            .mintchkNm4_Y = strData(C_担当者F)
-            .mstrchkNm4 = strData(C_担当者T)
-            .mblnchkNm5Flag = strData(C_クラスF)
-            .mintchkNm5_X = strData(C_クラスT)
-            .mintchkNm5_Y = strData(C_委託F)
-            .mstrchkNm5 = strData(C_委託T)
-            .mblnchkNm6Flag = strData(C_レポートF)
-            .mintchkNm6_X = strData(C_レポートT)
-            .mintchkNm6_Y = strData(C_レジF)
-            .mstrchkNm6 = strData(C_レジT)
+            .mstrchkNm3 = strData(18)
+            .mblnchkNm4Flag = strData(19)
+            .mintchkNm4_X = strData(20)
+            .mintchkNm4_Y = strData(21)
+            .mstrchkNm4 = strData(22)
+            .mblnchkNm5Flag = strData(23)
+            .mintchkNm5_X = strData(24)
+            .mintchkNm5_Y = strData(25)
+            .mstrchkNm5 = strData(26)
+            .mblnchkNm6Flag = strData(27)
+            .mintchkNm6_X = strData(28)
+            .mintchkNm6_Y = strData(29)
+            .mstrchkNm6 = strData(30)
 
             ' Each checkbox is independent: any option whose flag field is 2 starts ticked.
             If CInt(strData(7)) = 2 Then .mblnchkNm1_Chk = True
             If CInt(strData(11)) = 2 Then .mblnchkNm2_Chk = True
             If CInt(strData(15)) = 2 Then .mblnchkNm3_Chk = True
-            If CInt(strData(C_得意先F)) = 2 Then .mblnchkNm4_Chk = True
-            If CInt(strData(C_クラスF)) = 2 Then .mblnchkNm5_Chk = True
-            If CInt(strData(C_レポートF)) = 2 Then .mblnchkNm6_Chk = True
+            If CInt(strData(19)) = 2 Then .mblnchkNm4_Chk = True
+            If CInt(strData(23)) = 2 Then .mblnchkNm5_Chk = True
+            If CInt(strData(27)) = 2 Then .mblnchkNm6_Chk = True
 
         End With
     End Sub
@@ -896,19 +892,19 @@ Public Class mFrmH0806MTA
             .mblnchkNm3Flag = strData(15)
             .mintchkNm3_X = strData(16)
             .mintchkNm3_Y = strData(17)
-            .mstrchkNm3 = strData(C_商品T)
-            .mblnchkNm4Flag = strData(C_得意先F)
-            .mintchkNm4_X = strData(C_得意先T)
-            .mintchkNm4_Y = strData(C_担当者F)
-            .mstrchkNm4 = strData(C_担当者T)
-            .mblnchkNm5Flag = strData(C_クラスF)
-            .mintchkNm5_X = strData(C_クラスT)
-            .mintchkNm5_Y = strData(C_委託F)
-            .mstrchkNm5 = strData(C_委託T)
-            .mblnchkNm6Flag = strData(C_レポートF)
-            .mintchkNm6_X = strData(C_レポートT)
-            .mintchkNm6_Y = strData(C_レジF)
-            .mstrchkNm6 = strData(C_レジT)
+            .mstrchkNm3 = strData(18)
+            .mblnchkNm4Flag = strData(19)
+            .mintchkNm4_X = strData(20)
+            .mintchkNm4_Y = strData(21)
+            .mstrchkNm4 = strData(22)
+            .mblnchkNm5Flag = strData(23)
+            .mintchkNm5_X = strData(24)
+            .mintchkNm5_Y = strData(25)
+            .mstrchkNm5 = strData(26)
+            .mblnchkNm6Flag = strData(27)
+            .mintchkNm6_X = strData(28)
+            .mintchkNm6_Y = strData(29)
+            .mstrchkNm6 = strData(30)
 
             ' For radios, only the first option with flag 2 starts selected.
             If CInt(strData(7)) = 2 Then
@@ -917,11 +913,11 @@ Public Class mFrmH0806MTA
                 .mblnchkNm2_Chk = True
             ElseIf CInt(strData(15)) = 2 Then
                 .mblnchkNm3_Chk = True
-            ElseIf CInt(strData(C_得意先F)) = 2 Then
+            ElseIf CInt(strData(19)) = 2 Then
                 .mblnchkNm4_Chk = True
-            ElseIf CInt(strData(C_クラスF)) = 2 Then
+            ElseIf CInt(strData(23)) = 2 Then
                 .mblnchkNm5_Chk = True
-            ElseIf CInt(strData(C_レポートF)) = 2 Then
+            ElseIf CInt(strData(27)) = 2 Then
                 .mblnchkNm6_Chk = True
             End If
 
@@ -953,9 +949,7 @@ Public Class mFrmH0806MTA
             .mintNnsMaxByte = strData(15)
             .mintCopyFlag = strData(16)
             .mstrMemo1 = strData(17)
-            ' C_商品T is 18 and serves here only as a field index, so renumbering the C_...F/T
-            ' constants shifts this parsing.
-            .mstrMemo2 = strData(C_商品T)
+            .mstrMemo2 = strData(18)
         End With
 
 
@@ -1119,9 +1113,9 @@ Public Class mFrmH0806MTA
                 .cbo日付From.Visible = False
                 .txt日付To.Visible = True
 
-                ' Closing days 1 to 27 (C_レポートT minus 1) are used as given. A month value yyyymm
+                ' Closing days 1 to 27 are used as given. A month value yyyymm
                 ' with day 20 gives yyyymm20, shown as yyyy/mm/20.
-                If intKEI <= C_レポートT - 1 Then
+                If intKEI <= 27 Then
                     intTaxKubn = (intNen * 100 + intKEI)
                     .txt日付To.Text = Format(intTaxKubn, "0000/00/00")
                 Else
@@ -1275,9 +1269,7 @@ Public Class mFrmH0806MTA
         Dim intCSV_Write_Status As Integer
 
         With gobjCommDB
-            ' Message numbers here reuse the C_... item constants as plain numbers (C_委託T is 26).
-            ' Changing those constants changes the messages shown.
-            If .FncGET_MSG(C_委託T, C_委託T) = True Then
+            If .FncGET_MSG(26, 26) = True Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
             End If
         End With
@@ -1307,7 +1299,7 @@ Public Class mFrmH0806MTA
                 If fncCSV_Write_Head() = True Then
                     If fncCSV_Write_Item() = True Then
                         With gobjCommDB
-                            If .FncGET_MSG(C_レポートF, C_レポートF) = True Then
+                            If .FncGET_MSG(27, 27) = True Then
                                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                             End If
                         End With
@@ -1320,7 +1312,7 @@ Public Class mFrmH0806MTA
                 End If
             Case 1
                 With gobjCommDB
-                    If .FncGET_MSG(C_担当者F, C_担当者F) = True Then
+                    If .FncGET_MSG(21, 21) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
@@ -1329,7 +1321,7 @@ Public Class mFrmH0806MTA
                 Exit Sub
             Case 2
                 With gobjCommDB
-                    If .FncGET_MSG(C_クラスF, C_クラスF) = True Then
+                    If .FncGET_MSG(23, 23) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
@@ -1338,7 +1330,7 @@ Public Class mFrmH0806MTA
                 Exit Sub
             Case Else
                 With gobjCommDB
-                    If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                    If .FncGET_MSG(20, 20) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
@@ -1364,7 +1356,7 @@ Public Class mFrmH0806MTA
             End If
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then MsgBox(.mstrMsg_1, MsgBoxStyle.OkOnly)
+                If .FncGET_MSG(20, 20) = True Then MsgBox(.mstrMsg_1, MsgBoxStyle.OkOnly)
             End With
             Return False
         End If
@@ -1382,7 +1374,7 @@ Public Class mFrmH0806MTA
             Return True
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then MsgBox(.mstrMsg_1, MsgBoxStyle.OkOnly)
+                If .FncGET_MSG(20, 20) = True Then MsgBox(.mstrMsg_1, MsgBoxStyle.OkOnly)
             End With
             Return False
         End If
@@ -1504,7 +1496,7 @@ Public Class mFrmH0806MTA
             If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strData) = True Then
             Else
                 With gobjCommDB
-                    If .FncGET_MSG(C_得意先T, C_得意先T) = True Then MsgBox(.mstrMsg_1, MsgBoxStyle.OkOnly)
+                    If .FncGET_MSG(20, 20) = True Then MsgBox(.mstrMsg_1, MsgBoxStyle.OkOnly)
                 End With
                 Return False
             End If
@@ -2982,7 +2974,7 @@ Public Class mFrmH0806MTA
                         If mdecRec_Cnt > 0 Then
 
                             With gobjCommDB
-                                If .FncGET_MSG(C_クラスT, C_クラスT) = True Then
+                                If .FncGET_MSG(24, 24) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
 
@@ -2998,7 +2990,7 @@ Public Class mFrmH0806MTA
                             frmPrint3 = Nothing
 
                             With gobjCommDB
-                                If .FncGET_MSG(C_委託F, C_委託F) = True Then
+                                If .FncGET_MSG(25, 25) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
 
@@ -3020,7 +3012,7 @@ Public Class mFrmH0806MTA
                         If mdecRec_Cnt > 0 Then
 
                             With gobjCommDB
-                                If .FncGET_MSG(C_レポートT, C_レポートT) = True Then
+                                If .FncGET_MSG(28, 28) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
                             End With
@@ -3364,7 +3356,7 @@ Public Class mFrmH0806MTA
             '   0:ＯＫ
             Case 0
                 With gobjCommDB
-                    If .FncGET_MSG(C_レジF, C_レジF) = True Then
+                    If .FncGET_MSG(29, 29) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                 End With
@@ -3372,21 +3364,21 @@ Public Class mFrmH0806MTA
             Case 1
                 '   1:担当者コード不正
                 With gobjCommDB
-                    If .FncGET_MSG(C_担当者F, C_担当者F) = True Then
+                    If .FncGET_MSG(21, 21) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                 End With
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
             Case 2
                 With gobjCommDB
-                    If .FncGET_MSG(C_担当者T, C_担当者T) = True Then
+                    If .FncGET_MSG(22, 22) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                 End With
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
             Case Else
                 With gobjCommDB
-                    If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                    If .FncGET_MSG(20, 20) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                 End With
