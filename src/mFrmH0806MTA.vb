@@ -1092,7 +1092,7 @@ Public Class mFrmH0806MTA
     Private Sub Sub締日処理()
         Dim intNen As Integer
         Dim intKEI As Integer
-        Dim intTaxKubn As Integer
+        Dim intDate As Integer
 
 
         With gFrmプリント範囲
@@ -1101,7 +1101,7 @@ Public Class mFrmH0806MTA
             '=== 20170412 ===
 
             intKEI = Val(.txtレポートFrom.Text)
-            intTaxKubn = 0
+            intDate = 0
             ' Closing day 0 means an explicit date range, so both date boxes are shown. Any other
             ' value hides the start date and derives the end date from the month.
             If intKEI = 0 Then
@@ -1116,15 +1116,15 @@ Public Class mFrmH0806MTA
                 ' Closing days 1 to 27 are used as given. A month value yyyymm
                 ' with day 20 gives yyyymm20, shown as yyyy/mm/20.
                 If intKEI <= 27 Then
-                    intTaxKubn = (intNen * 100 + intKEI)
-                    .txt日付To.Text = Format(intTaxKubn, "0000/00/00")
+                    intDate = (intNen * 100 + intKEI)
+                    .txt日付To.Text = Format(intDate, "0000/00/00")
                 Else
                     ' Values of 28 and above are forced to 99, which is treated as month end. The
                     ' end date then comes from gobj日付管理 for the month that starts at day 01.
                     .txtレポートFrom.Text = "99"
                     intKEI = 99
                     '=== 20170421 ===
-                    intTaxKubn = intNen * 100 + 1
+                    intDate = intNen * 100 + 1
                     '=== 20170421 ===
 
                     With gobj日付管理
@@ -1132,8 +1132,8 @@ Public Class mFrmH0806MTA
                         .mint締日 = intKEI
                         .mint週開始 = gintIni週開始曜日
 
-                        .mintStartDate = intTaxKubn
-                        .mintEndDate = intTaxKubn
+                        .mintStartDate = intDate
+                        .mintEndDate = intDate
 
                         .Fnc日付範囲取得()
                         .Fnc年月範囲取得()
@@ -1653,29 +1653,29 @@ Public Class mFrmH0806MTA
         NewRow("TENPO") = intTenpo
         NewRow("SIIRECD") = CInt(Row("GSIIRE"))
 
-        Dim intFlag As Boolean = False
+        Dim blnFlag As Boolean = False
         With NewRow
             Dim strSIIRENM As String
-            Dim intCD153 As Integer = CInt(Row("GSIIRE"))
+            Dim intSiireCd As Integer = CInt(Row("GSIIRE"))
             strSIIRENM = String.Empty
 
             ' Names are taken from gSiire_Item first; the supplier master is read only for a code
             ' not in that list. gintNameGet 0 selects the name, any other value the kana.
             For Each uSIIRE As Siiredata In gSiire_Item
-                If intCD153 = uSIIRE.intSiire Then
+                If intSiireCd = uSIIRE.intSiire Then
                     If gintNameGet = 0 Then
                         strSIIRENM = uSIIRE.strNM
                     Else
                         strSIIRENM = uSIIRE.strKANA
                     End If
 
-                    intFlag = True
+                    blnFlag = True
                     Exit For
                 End If
             Next uSIIRE
             .Item("SIIRENM") = strSIIRENM
 
-            If intFlag = False Then
+            If blnFlag = False Then
                 With gobjSiire
                     .sub_Clear_All()
                     '仕入先マスター（ＷＨＥＲＥ条件）
@@ -1780,26 +1780,26 @@ Public Class mFrmH0806MTA
         NewRow("KUBN") = CInt(Row("GKUBN"))
         NewRow("KUBNNM") = Fnc区分名称(CInt(Row("GKUBN")))
 
-        Dim intFlag As Boolean = False
+        Dim blnFlag As Boolean = False
         With NewRow
             Dim strSIIRENM As String
-            Dim intCD153 As Integer = CInt(Row("GSIIRE"))
+            Dim intSiireCd As Integer = CInt(Row("GSIIRE"))
             strSIIRENM = String.Empty
 
             For Each uSIIRE As Siiredata In gSiire_Item
-                If intCD153 = uSIIRE.intSiire Then
+                If intSiireCd = uSIIRE.intSiire Then
                     If gintNameGet = 0 Then
                         strSIIRENM = uSIIRE.strNM
                     Else
                         strSIIRENM = uSIIRE.strKANA
                     End If
-                    intFlag = True
+                    blnFlag = True
                     Exit For
                 End If
             Next uSIIRE
             .Item("SIIRENM") = strSIIRENM
 
-            If intFlag = False Then
+            If blnFlag = False Then
                 With gobjSiire
                     .sub_Clear_All()
                     '仕入先マスター（ＷＨＥＲＥ条件）
@@ -1899,7 +1899,7 @@ Public Class mFrmH0806MTA
     Private Sub subMain_Insert_伝票明細(ByVal Row As DataRow, ByVal intTenpo As Integer)
 
         Dim NewRow As DataRow
-        Dim intFlag As Boolean
+        Dim blnFlag As Boolean
 
         Dim intTenpoIn As Integer
         Dim lngJan As Long
@@ -1951,26 +1951,26 @@ Public Class mFrmH0806MTA
         NewRow("ZAN") = 0
         NewRow("MEMO") = ""
 
-        intFlag = False
+        blnFlag = False
         With NewRow
             Dim strSIIRENM As String
-            Dim intCD153 As Integer = CInt(Row("GSIIRE"))
+            Dim intSiireCd As Integer = CInt(Row("GSIIRE"))
             strSIIRENM = String.Empty
 
             For Each uSIIRE As Siiredata In gSiire_Item
-                If intCD153 = uSIIRE.intSiire Then
+                If intSiireCd = uSIIRE.intSiire Then
                     If gintNameGet = 0 Then
                         strSIIRENM = uSIIRE.strNM
                     Else
                         strSIIRENM = uSIIRE.strKANA
                     End If
-                    intFlag = True
+                    blnFlag = True
                     Exit For
                 End If
             Next uSIIRE
             .Item("SIIRENM") = strSIIRENM
 
-            If intFlag = False Then
+            If blnFlag = False Then
                 With gobjSiire
                     .sub_Clear_All()
                     '仕入先マスター（ＷＨＥＲＥ条件）
@@ -2042,7 +2042,7 @@ Public Class mFrmH0806MTA
         If findRow Is Nothing Then
             '
             Dim NewRow As DataRow
-            Dim intFlag As Boolean
+            Dim blnFlag As Boolean
 
             NewRow = gdtbMain.NewRow
             NewRow("TENPO") = intTenpo
@@ -2064,26 +2064,26 @@ Public Class mFrmH0806MTA
             NewRow("ZAN") = CInt(0)
             NewRow("MEMO") = ""
 
-            intFlag = False
+            blnFlag = False
             With NewRow
                 Dim strSIIRENM As String
-                Dim intCD153 As Integer = intSiire
+                Dim intSiireCd As Integer = intSiire
                 strSIIRENM = String.Empty
 
                 For Each uSIIRE As Siiredata In gSiire_Item
-                    If intCD153 = uSIIRE.intSiire Then
+                    If intSiireCd = uSIIRE.intSiire Then
                         If gintNameGet = 0 Then
                             strSIIRENM = uSIIRE.strNM
                         Else
                             strSIIRENM = uSIIRE.strKANA
                         End If
-                        intFlag = True
+                        blnFlag = True
                         Exit For
                     End If
                 Next uSIIRE
                 .Item("SIIRENM") = strSIIRENM
 
-                If intFlag = False Then
+                If blnFlag = False Then
                     With gobjSiire
                         .sub_Clear_All()
                         '仕入先マスター（ＷＨＥＲＥ条件）
@@ -2215,7 +2215,7 @@ Public Class mFrmH0806MTA
         Dim intDateCO As Integer
         Dim intTussihCO As Integer
         Dim intRbn2_1Bak As Integer
-        Dim intTaxType As Integer
+        Dim intType As Integer
         Dim intJANCD As Long
         Dim intKanji As Integer
         Dim blnTenpo As Boolean
@@ -2348,33 +2348,33 @@ Public Class mFrmH0806MTA
                     gdtbMain = Temp_DataTable
 
                     If gblnZanariOnly = True Then
-                        Dim intCd9 As Integer
-                        Dim intTenpo9 As Integer
-                        intCd9 = 99999999
-                        intTenpo9 = 99999
+                        Dim intSiireBak As Integer
+                        Dim intTenpoBak As Integer
+                        intSiireBak = 99999999
+                        intTenpoBak = 99999
                         ' Walks backwards so that removing a row does not shift the rows still to
-                        ' be visited. intCd9 and intTenpo9 hold the store and supplier of the row
-                        ' after this one in sorted order. The test below is therefore true only
+                        ' be visited. intTenpoBak and intSiireBak hold the store and supplier of the
+                        ' row after this one in sorted order. The test below is therefore true only
                         ' for the last row of each store and supplier group. The starting values
                         ' make the final row of the table count as a group end.
                         For intCnt = gdtbMain.Rows.Count - 1 To 0 Step -1
                             Dim drMain As DataRow = gdtbMain.Rows(intCnt)
                             intTenpo = CInt(drMain("TENPO"))
                             intSiire = CInt(drMain("SIIRECD"))
-                            intTaxType = CInt(drMain("TYPE"))
-                            If intTenpo <> intTenpo9 Or intSiire <> intCd9 Then
+                            intType = CInt(drMain("TYPE"))
+                            If intTenpo <> intTenpoBak Or intSiire <> intSiireBak Then
                                 ' The opening row sorts first in its group because its SDATE is 0.
                                 ' An opening row that is also the last row of its group therefore
                                 ' has no slips after it. Such a supplier is dropped only when its
                                 ' carried balance is 0. For example, a group holding only an
                                 ' opening row with ZAN 0 is removed, while the same row followed
                                 ' by one slip total stays.
-                                If intTaxType = 0 And CDec(drMain("ZAN")) = 0 Then
+                                If intType = 0 And CDec(drMain("ZAN")) = 0 Then
                                     gdtbMain.Rows.Remove(drMain)
                                 End If
                             End If
-                            intCd9 = intSiire
-                            intTenpo9 = intTenpo
+                            intSiireBak = intSiire
+                            intTenpoBak = intTenpo
                         Next intCnt
                     End If
                 End If
@@ -3068,12 +3068,12 @@ Public Class mFrmH0806MTA
         'RB_条件１の設定アセスメント対応
         Dim blnReturn As Boolean
         Dim inti As Integer
-        Dim intCD10_S As Integer, intCD10_E As Integer, strCDName As String
+        Dim intSiireCD_S As Integer, intSiireCD_E As Integer, strCDName As String
 
         blnReturn = True
 
-        intCD10_S = CInt(gFrmプリント範囲.txt仕入先From.Text)
-        intCD10_E = CInt(gFrmプリント範囲.txt仕入先To.Text)
+        intSiireCD_S = CInt(gFrmプリント範囲.txt仕入先From.Text)
+        intSiireCD_E = CInt(gFrmプリント範囲.txt仕入先To.Text)
         strCDName = Replace(gFrmプリント範囲.lbl仕入先.Text, "*", "")
         gblnTenpo_Item = gFrmプリント範囲.chk1_1.Checked
         gblnTenpo_All = gFrmプリント範囲.chk1_2.Checked
@@ -3104,7 +3104,7 @@ Public Class mFrmH0806MTA
         Else
             With gobjSiire
                 .mintKAISYA = gintIni会社
-                If .FncSIIRE範囲_取得(dtbSiire, intCD10_S, intCD10_E) = True Then
+                If .FncSIIRE範囲_取得(dtbSiire, intSiireCD_S, intSiireCD_E) = True Then
 
                     inti = dtbSiire.Rows.Count
                     If inti = 0 Then
@@ -3135,7 +3135,7 @@ Public Class mFrmH0806MTA
         Dim intJ As Integer
         Dim intSimeDate_S As Integer, intSimeDate_E As Integer
         Dim intSime As Integer, intKei As Integer
-        Dim mlngSime_Date_Idx As Integer
+        Dim intSime_Date_Idx As Integer
         Dim intCD10 As Integer
         Dim intSaveKEI As Integer
 
@@ -3148,7 +3148,7 @@ Public Class mFrmH0806MTA
         '=== 20200403 ===
         gFrmプリント範囲.CntFP.Refresh()
         '=== 20200403 ===
-        mlngSime_Date_Idx = -1
+        intSime_Date_Idx = -1
         For inti = 0 To intMax - 1
             With gobjSiire
 
@@ -3156,12 +3156,12 @@ Public Class mFrmH0806MTA
                 ' typed on the form. The list index therefore always equals inti.
                 If intKei = 0 Then
 
-                    mlngSime_Date_Idx = mlngSime_Date_Idx + 1
+                    intSime_Date_Idx = intSime_Date_Idx + 1
                     ReDim Preserve gSiire_Item(inti)
 
-                    gSiire_Item(mlngSime_Date_Idx).intSiire = dtbSiire.Rows(inti)("SIIRE")
-                    gSiire_Item(mlngSime_Date_Idx).intSime_DateS = intSimeDate_S         '締日開始
-                    gSiire_Item(mlngSime_Date_Idx).intSime_DateE = intSimeDate_E         '締日開始
+                    gSiire_Item(intSime_Date_Idx).intSiire = dtbSiire.Rows(inti)("SIIRE")
+                    gSiire_Item(intSime_Date_Idx).intSime_DateS = intSimeDate_S         '締日開始
+                    gSiire_Item(intSime_Date_Idx).intSime_DateE = intSimeDate_E         '締日開始
                     ''仕入先取得
                     .sub_Clear_All()
                     '仕入先マスター（ＷＨＥＲＥ条件）
@@ -3169,18 +3169,18 @@ Public Class mFrmH0806MTA
                     .mudtSIIRE(0).mintCD = dtbSiire.Rows(inti)("SIIRE")      '仕入先コード
                     '仕入先マスターデータ読込み()
                     If .fnc仕入先_get() = True Then
-                        gSiire_Item(mlngSime_Date_Idx).intTaxKubn = .mudtSIIRE(0).mintTAXKUBN
-                        gSiire_Item(mlngSime_Date_Idx).intTaxComp = .mudtSIIRE(0).mintTAXCOMP
-                        gSiire_Item(mlngSime_Date_Idx).strNM = .mudtSIIRE(0).mstrNM
-                        gSiire_Item(mlngSime_Date_Idx).strKANA = .mudtSIIRE(0).mstrKANA
+                        gSiire_Item(intSime_Date_Idx).intTaxKubn = .mudtSIIRE(0).mintTAXKUBN
+                        gSiire_Item(intSime_Date_Idx).intTaxComp = .mudtSIIRE(0).mintTAXCOMP
+                        gSiire_Item(intSime_Date_Idx).strNM = .mudtSIIRE(0).mstrNM
+                        gSiire_Item(intSime_Date_Idx).strKANA = .mudtSIIRE(0).mstrKANA
                         If .mudtSIIRE(0).mintTAXKUBN = 1 Then
                             gblnHasTaxKubn1 = True
                         End If
                     Else
-                        gSiire_Item(mlngSime_Date_Idx).intTaxComp = .mudtSIIRE(0).mintTAXCOMP
-                        gSiire_Item(mlngSime_Date_Idx).intTaxKubn = .mudtSIIRE(0).mintTAXKUBN
-                        gSiire_Item(mlngSime_Date_Idx).strNM = String.Empty
-                        gSiire_Item(mlngSime_Date_Idx).strKANA = String.Empty
+                        gSiire_Item(intSime_Date_Idx).intTaxComp = .mudtSIIRE(0).mintTAXCOMP
+                        gSiire_Item(intSime_Date_Idx).intTaxKubn = .mudtSIIRE(0).mintTAXKUBN
+                        gSiire_Item(intSime_Date_Idx).strNM = String.Empty
+                        gSiire_Item(intSime_Date_Idx).strKANA = String.Empty
                     End If
 
                 Else
@@ -3191,31 +3191,31 @@ Public Class mFrmH0806MTA
                     '締日抽出
                     intSime = .Fnc締日のチェック(intKei)
                     If intSime Then
-                        mlngSime_Date_Idx = mlngSime_Date_Idx + 1
-                        ReDim Preserve gSiire_Item(mlngSime_Date_Idx)
-                        gSiire_Item(mlngSime_Date_Idx).intSiire = dtbSiire.Rows(inti)("SIIRE")
+                        intSime_Date_Idx = intSime_Date_Idx + 1
+                        ReDim Preserve gSiire_Item(intSime_Date_Idx)
+                        gSiire_Item(intSime_Date_Idx).intSiire = dtbSiire.Rows(inti)("SIIRE")
 
                         '範囲日付の取得
 
-                        Call sub範囲日付を取得する(intSime, mlngSime_Date_Idx)
+                        Call sub範囲日付を取得する(intSime, intSime_Date_Idx)
 
                         ''仕入先マスター（ＷＨＥＲＥ条件）
                         .mudtSIIRE(0).mintKAISYA = gintIni会社          '会社コード
                         .mudtSIIRE(0).mintCD = dtbSiire.Rows(inti)("SIIRE")      '仕入先コード
                         '仕入先マスターデータ読込み()
                         If .fnc仕入先_get() = True Then
-                            gSiire_Item(mlngSime_Date_Idx).intTaxKubn = .mudtSIIRE(0).mintTAXKUBN
-                            gSiire_Item(mlngSime_Date_Idx).intTaxComp = .mudtSIIRE(0).mintTAXCOMP
-                            gSiire_Item(mlngSime_Date_Idx).strNM = .mudtSIIRE(0).mstrNM
-                            gSiire_Item(mlngSime_Date_Idx).strKANA = .mudtSIIRE(0).mstrKANA
+                            gSiire_Item(intSime_Date_Idx).intTaxKubn = .mudtSIIRE(0).mintTAXKUBN
+                            gSiire_Item(intSime_Date_Idx).intTaxComp = .mudtSIIRE(0).mintTAXCOMP
+                            gSiire_Item(intSime_Date_Idx).strNM = .mudtSIIRE(0).mstrNM
+                            gSiire_Item(intSime_Date_Idx).strKANA = .mudtSIIRE(0).mstrKANA
                             If .mudtSIIRE(0).mintTAXKUBN = 1 Then
                                 gblnHasTaxKubn1 = True
                             End If
                         Else
-                            gSiire_Item(mlngSime_Date_Idx).intTaxKubn = .mudtSIIRE(0).mintTAXKUBN
-                            gSiire_Item(mlngSime_Date_Idx).intTaxComp = .mudtSIIRE(0).mintTAXCOMP
-                            gSiire_Item(mlngSime_Date_Idx).strNM = String.Empty
-                            gSiire_Item(mlngSime_Date_Idx).strKANA = String.Empty
+                            gSiire_Item(intSime_Date_Idx).intTaxKubn = .mudtSIIRE(0).mintTAXKUBN
+                            gSiire_Item(intSime_Date_Idx).intTaxComp = .mudtSIIRE(0).mintTAXCOMP
+                            gSiire_Item(intSime_Date_Idx).strNM = String.Empty
+                            gSiire_Item(intSime_Date_Idx).strKANA = String.Empty
                         End If
 
                     End If
@@ -3229,7 +3229,7 @@ Public Class mFrmH0806MTA
 
         ' The count of filled slots, not the last index. FncKAURKAN_Set loops from 0 to gSiire_Max
         ' minus 1.
-        gSiire_Max = mlngSime_Date_Idx + 1
+        gSiire_Max = intSime_Date_Idx + 1
         mdecRec_Cnt = gSiire_Max
 
         gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
