@@ -543,7 +543,6 @@ Public Class mFrmH0806MTA
         ' from defaults; a file that fails to deserialize shows message 90 and closes the form.
         Dim objStreamReader As System.IO.StreamReader   'StreamReader
         Dim objXmlData As XmlData = Nothing            'デシリアライズするXmlDataクラス
-        Dim violation As Exception = Nothing            '例外
 
         With gobjCommDB
             If .gintSYS_TYPE = INT_PARA_1 Then
@@ -1488,7 +1487,7 @@ Public Class mFrmH0806MTA
                     ' HENPIN, minus HARAI. SONOTA is printed but does not enter the balance, and
                     ' HENPIN is added as stored, not subtracted. Example: balance 10000, SIIRE
                     ' 5000, TAX 500, HENPIN -1000 and HARAI 3000 give 11500.
-                    dcmZanKin = CDec(CDec(dcmZanKin + CDec(objROW("SIIRE")) + CDec(objROW("TAX"))) + CDec(objROW("HENPIN"))) - CDec(objROW("HARAI"))
+                    dcmZanKin = dcmZanKin + CDec(objROW("SIIRE")) + CDec(objROW("TAX")) + CDec(objROW("HENPIN")) - CDec(objROW("HARAI"))
                     strData = strData & CStr(dcmZanKin) & ","
                     strData = strData & objROW("MEMO").ToString & ","
             End Select
@@ -1609,11 +1608,11 @@ Public Class mFrmH0806MTA
         If gblnTenpo_Item = True Then
             col_key_value(0) = intTenpo
             col_key_value(1) = CInt(dROW("GSIIRE"))
-            col_key_value(2) = CInt(0)
-            col_key_value(3) = CInt(0)
-            col_key_value(4) = CInt(0)
-            col_key_value(5) = CInt(0)
-            col_key_value(6) = CInt(0)
+            col_key_value(2) = 0
+            col_key_value(3) = 0
+            col_key_value(4) = 0
+            col_key_value(5) = 0
+            col_key_value(6) = 0
 
             '検索されたROWの取得を行う
             Dim findRow As DataRow
@@ -1628,11 +1627,11 @@ Public Class mFrmH0806MTA
         If gblnTenpo_All = True Then
             col_key_value(0) = 99999
             col_key_value(1) = CInt(dROW("GSIIRE"))
-            col_key_value(2) = CInt(0)
-            col_key_value(3) = CInt(0)
-            col_key_value(4) = CInt(0)
-            col_key_value(5) = CInt(0)
-            col_key_value(6) = CInt(0)
+            col_key_value(2) = 0
+            col_key_value(3) = 0
+            col_key_value(4) = 0
+            col_key_value(5) = 0
+            col_key_value(6) = 0
 
             '検索されたROWの取得を行う
             Dim findRow As DataRow
@@ -1730,7 +1729,7 @@ Public Class mFrmH0806MTA
             col_key_value(1) = CInt(dROW("GSIIRE"))
             col_key_value(2) = CInt(dROW("GDATE"))
             col_key_value(3) = CInt(dROW("GDENP"))
-            col_key_value(4) = CInt(2) '0:前残　1:明細　2：伝票計
+            col_key_value(4) = 2 '0:前残　1:明細　2：伝票計
             col_key_value(5) = CInt(dROW("GSEQ"))
             col_key_value(6) = CInt(dROW("GGYO"))
 
@@ -1751,7 +1750,7 @@ Public Class mFrmH0806MTA
             col_key_value(1) = CInt(dROW("GSIIRE"))
             col_key_value(2) = CInt(dROW("GDATE"))
             col_key_value(3) = CInt(dROW("GDENP"))
-            col_key_value(4) = CInt(2) '0:前残　1:明細　2：伝票計
+            col_key_value(4) = 2 '0:前残　1:明細　2：伝票計
             col_key_value(5) = CInt(dROW("GSEQ"))
             col_key_value(6) = CInt(dROW("GGYO"))
 
@@ -1774,7 +1773,7 @@ Public Class mFrmH0806MTA
         NewRow("SIIRECD") = CInt(Row("GSIIRE"))
         NewRow("SDATE") = CInt(Row("GDATE"))
         NewRow("DENP") = CInt(Row("GDENP"))
-        NewRow("TYPE") = CInt(2) '0:前残　1:明細　2：伝票合計
+        NewRow("TYPE") = 2 '0:前残　1:明細　2：伝票合計
         NewRow("SEQ") = CInt(Row("GSEQ"))
         NewRow("LINE") = CInt(Row("GGYO"))
         NewRow("KUBN") = CInt(Row("GKUBN"))
@@ -1859,7 +1858,7 @@ Public Class mFrmH0806MTA
             col_key_value(1) = CInt(dROW("GSIIRE"))
             col_key_value(2) = CInt(dROW("GDATE"))
             col_key_value(3) = CInt(dROW("GDENP"))
-            col_key_value(4) = CInt(1) '0:前残　1:明細　2：伝票計
+            col_key_value(4) = 1 '0:前残　1:明細　2：伝票計
             col_key_value(5) = CInt(dROW("GSEQ"))
             col_key_value(6) = CInt(dROW("GGYO"))
 
@@ -1880,7 +1879,7 @@ Public Class mFrmH0806MTA
             col_key_value(1) = CInt(dROW("GSIIRE"))
             col_key_value(2) = CInt(dROW("GDATE"))
             col_key_value(3) = CInt(dROW("GDENP"))
-            col_key_value(4) = CInt(1) '0:前残　1:明細　2：伝票計
+            col_key_value(4) = 1 '0:前残　1:明細　2：伝票計
             col_key_value(5) = CInt(dROW("GSEQ"))
             col_key_value(6) = CInt(dROW("GGYO"))
 
@@ -1913,10 +1912,10 @@ Public Class mFrmH0806MTA
         NewRow("SIIRECD") = CInt(Row("GSIIRE"))
         NewRow("SDATE") = CInt(Row("GDATE"))
         NewRow("DENP") = CInt(Row("GDENP"))
-        NewRow("TYPE") = CInt(1) '0:前残　1:明細　2：伝票計
+        NewRow("TYPE") = 1 '0:前残　1:明細　2：伝票計
         NewRow("SEQ") = CInt(Row("GSEQ"))
         NewRow("LINE") = CInt(Row("GGYO"))
-        NewRow("KUBN") = CInt(0)
+        NewRow("KUBN") = 0
         NewRow("KUBNNM") = ""
 
 
@@ -2030,12 +2029,12 @@ Public Class mFrmH0806MTA
         Dim findRow As DataRow
 
         col_key_value(0) = intTenpo
-        col_key_value(1) = CInt(intSiire)
-        col_key_value(2) = CInt(0)
-        col_key_value(3) = CInt(0)
-        col_key_value(4) = CInt(0)
-        col_key_value(5) = CInt(0)
-        col_key_value(6) = CInt(0)
+        col_key_value(1) = intSiire
+        col_key_value(2) = 0
+        col_key_value(3) = 0
+        col_key_value(4) = 0
+        col_key_value(5) = 0
+        col_key_value(6) = 0
 
 
         findRow = gdtbMain.Rows.Find(col_key_value)
@@ -2046,22 +2045,22 @@ Public Class mFrmH0806MTA
 
             NewRow = gdtbMain.NewRow
             NewRow("TENPO") = intTenpo
-            NewRow("SIIRECD") = CInt(intSiire)
-            NewRow("SDATE") = CInt(0)
-            NewRow("DENP") = CInt(0)
-            NewRow("TYPE") = CInt(0) '0:前残　1:明細　2：伝票計
-            NewRow("SEQ") = CInt(0)
-            NewRow("KUBN") = CInt(0)
+            NewRow("SIIRECD") = intSiire
+            NewRow("SDATE") = 0
+            NewRow("DENP") = 0
+            NewRow("TYPE") = 0 '0:前残　1:明細　2：伝票計
+            NewRow("SEQ") = 0
+            NewRow("KUBN") = 0
             NewRow("KUBNNM") = ""
-            NewRow("JAN") = CInt(0)
+            NewRow("JAN") = 0
             NewRow("JANNM") = ""
-            NewRow("KOSU") = CInt(0)
-            NewRow("SIIRE") = CInt(0)
-            NewRow("HENPIN") = CInt(0)
-            NewRow("TAX") = CInt(0)
-            NewRow("SONOTA") = CInt(0)
-            NewRow("HARAI") = CInt(0)
-            NewRow("ZAN") = CInt(0)
+            NewRow("KOSU") = 0
+            NewRow("SIIRE") = 0
+            NewRow("HENPIN") = 0
+            NewRow("TAX") = 0
+            NewRow("SONOTA") = 0
+            NewRow("HARAI") = 0
+            NewRow("ZAN") = 0
             NewRow("MEMO") = ""
 
             blnFlag = False
@@ -2088,7 +2087,7 @@ Public Class mFrmH0806MTA
                         .sub_Clear_All()
                         '仕入先マスター（ＷＨＥＲＥ条件）
                         .mudtSIIRE(0).mintKAISYA = gintIni会社
-                        .mudtSIIRE(0).mintCD = CInt(intSiire)          '仕入先コード
+                        .mudtSIIRE(0).mintCD = intSiire          '仕入先コード
                         ' 仕入先ﾏｽﾀﾃﾞｰﾀ読込み()
                         If .fnc仕入先_get() = True Then
                             If gintNameGet = 0 Then
@@ -2144,7 +2143,6 @@ Public Class mFrmH0806MTA
     End Function
 
     Private Sub Sub税率別データ_Set(ByVal tenpo As Integer, ByVal siire As Integer, ByVal taxKubn As Integer, ByVal dROW As DataRow)
-        Dim targetDate As Integer
         Dim intSDATE As Integer
         Dim intDENP As Integer
         Dim intSEQ As Integer
@@ -2152,7 +2150,6 @@ Public Class mFrmH0806MTA
         Dim taxRate As Integer
         Dim taxInfo As clsTAXMF.TaxInfo
 
-        targetDate = CInt(dROW("GDATE"))    'GDATE
         intSDATE = CInt(dROW("GDATE"))
         intDENP = CInt(dROW("GDENP"))
         intSEQ = CInt(dROW("GSEQ"))
@@ -2164,7 +2161,7 @@ Public Class mFrmH0806MTA
         ' no entry, the row is keyed under rate 0.
         If taxRate = 0 Then '複数税率マスター対応
             If multipleTaxMFNum = 0 Then multipleTaxMFNum = 1
-            taxInfo = gobjTaxMF.GetTaxInfo(multipleTaxMFNum, targetDate)
+            taxInfo = gobjTaxMF.GetTaxInfo(multipleTaxMFNum, intSDATE)
             If taxInfo IsNot Nothing Then
                 taxRate = CInt(taxInfo.RITU)
             End If
