@@ -15,7 +15,7 @@ Module ModH0806MTAA_Main
     Public gintIni端末 As Integer
     Public gstrIni端末名称 As String
     Public glngIni担当者 As Long
-    Public gintInt複数起動 As Integer  '1:複数起動可
+    Public gintIni複数起動 As Integer  '1:複数起動可
     Public gstrIniオラクル As String
     Public gstrIniCSV_READ_PATH As String
     Public gstrIniCSV_READ_PATHLast As String

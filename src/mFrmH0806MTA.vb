@@ -275,7 +275,7 @@ Public Class mFrmH0806MTA
         gintIni端末 = gobjCommDB.Xml初期設定.Xml端末                   '端末番号
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称           '店舗名称
         glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者               '担当者
-        gintInt複数起動 = gobjCommDB.Xml初期設定.Xml複数起動           '複数起動許可
+        gintIni複数起動 = gobjCommDB.Xml初期設定.Xml複数起動           '複数起動許可
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル           'オラクル接続
 
         gstrIniCSV_READ_PATH = gobjCommDB.Xml初期設定.XmlCSV_READ_PATH          'ＣＳＶ読込みパス
@@ -2066,11 +2066,10 @@ Public Class mFrmH0806MTA
             blnFlag = False
             With NewRow
                 Dim strSIIRENM As String
-                Dim intSiireCd As Integer = intSiire
                 strSIIRENM = String.Empty
 
                 For Each uSIIRE As Siiredata In gSiire_Item
-                    If intSiireCd = uSIIRE.intSiire Then
+                    If intSiire = uSIIRE.intSiire Then
                         If gintNameGet = 0 Then
                             strSIIRENM = uSIIRE.strNM
                         Else
@@ -3245,7 +3244,7 @@ Public Class mFrmH0806MTA
     ''' previous month.
     ''' </summary>
     Private Sub sub範囲日付を取得する(ByVal intNo As Integer, ByVal intJ As Integer)
-        Dim dtmTodayDate As Date
+        Dim dtmMonthStart As Date
         Dim intCnt As Integer
         Dim i As Integer
         Dim intSC_Date As Integer
@@ -3254,10 +3253,10 @@ Public Class mFrmH0806MTA
         intSC_Date = CInt(Replace(gFrmプリント範囲.txt年月From.Text, "/", "")) * 100
         ' Day 1 of the chosen month as a Date, used for month lengths and for stepping back one
         ' month.
-        dtmTodayDate = Format(CInt(Replace(gFrmプリント範囲.txt年月From.Text, "/", "")) * 100 + 1, "0000/00/00")
+        dtmMonthStart = Format(CInt(Replace(gFrmプリント範囲.txt年月From.Text, "/", "")) * 100 + 1, "0000/00/00")
 
         If gobjSiire.mintSime_date(intNo) = 99 Then
-            i = System.DateTime.DaysInMonth(dtmTodayDate.Year, dtmTodayDate.Month)
+            i = System.DateTime.DaysInMonth(dtmMonthStart.Year, dtmMonthStart.Month)
             gSiire_Item(intJ).intSime_DateE = intSC_Date + i
         Else
             gSiire_Item(intJ).intSime_DateE = intSC_Date + gobjSiire.mintSime_date(intNo)
@@ -3266,7 +3265,7 @@ Public Class mFrmH0806MTA
         If intNo > 1 Then
             intNo = intNo - 1
             If gobjSiire.mintSime_date(intNo) = 99 Then
-                i = System.DateTime.DaysInMonth(dtmTodayDate.Year, dtmTodayDate.Month)
+                i = System.DateTime.DaysInMonth(dtmMonthStart.Year, dtmMonthStart.Month)
                 gSiire_Item(intJ).intSime_DateS = intSC_Date + i
             Else
                 ' Plus 1 because the previous closing day itself belongs to the earlier period.
@@ -3280,12 +3279,12 @@ Public Class mFrmH0806MTA
             For intCnt = 6 To 1 Step -1
                 If gobjSiire.mintSime_date(intCnt) <> 0 Then
                     intNo = intCnt
-                    dtmTodayDate = dtmTodayDate.AddMonths(-1)
+                    dtmMonthStart = dtmMonthStart.AddMonths(-1)
                     If gobjSiire.mintSime_date(intNo) = 99 Then
-                        i = System.DateTime.DaysInMonth(dtmTodayDate.Year, dtmTodayDate.Month)
-                        gSiire_Item(intJ).intSime_DateS = CInt(Format(dtmTodayDate.AddDays(i), "yyyyMMdd"))
+                        i = System.DateTime.DaysInMonth(dtmMonthStart.Year, dtmMonthStart.Month)
+                        gSiire_Item(intJ).intSime_DateS = CInt(Format(dtmMonthStart.AddDays(i), "yyyyMMdd"))
                     Else
-                        gSiire_Item(intJ).intSime_DateS = CInt(Format(dtmTodayDate.AddDays(gobjSiire.mintSime_date(intNo)), "yyyyMMdd"))
+                        gSiire_Item(intJ).intSime_DateS = CInt(Format(dtmMonthStart.AddDays(gobjSiire.mintSime_date(intNo)), "yyyyMMdd"))
                     End If
                     Exit For
                 End If
