@@ -1,4 +1,4 @@
-' Stand-in for the maker's Oracle.DataAccess.Client (Oracle's data provider), which is not to be had.
+' Stand-in for Oracle.DataAccess.Client (Oracle's data provider), which is not to be had.
 ' OracleConnection and OracleTransaction hand every call on to Npgsql; the connection string is a
 ' PostgreSQL one (the settings' Xmlオラクル), and the other stand-ins run their SQL through it.
 Namespace Oracle.DataAccess.Client
