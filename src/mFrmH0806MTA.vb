@@ -1387,7 +1387,6 @@ Public Class mFrmH0806MTA
         Dim strData As String
 
         Dim intRecCnt As Integer
-        Dim intCnt As Integer
 
         intColumnCnt = gdtbMain.Columns.Count
 
@@ -2203,21 +2202,10 @@ Public Class mFrmH0806MTA
         ' lines (only when line printing is on), and finally sorting with optional removal of idle
         ' suppliers. mdecRec_Cnt ends as the final row count, and 0 means there is nothing to
         ' output. A failed query stops the collection there with mdecRec_Cnt 0.
-        Dim intIndex As Integer
-        Dim intRecCnt As Integer
         Dim intTenpo As Integer
         Dim intSiire As Integer
-        Dim intCnt As Integer, intCnt3 As Integer
-        Dim intDateCO As Integer
-        Dim intTussihCO As Integer
-        Dim intRbn2_1Bak As Integer
+        Dim intCnt As Integer
         Dim intType As Integer
-        Dim intJANCD As Long
-        Dim intKanji As Integer
-        Dim blnTenpo As Boolean
-        Dim intMEMO As Integer
-        Dim intZanariCO As Integer
-        Dim intCd10 As Integer
         Dim strSortS As String = "TENPO , SIIRECD , SDATE , SEQ ,DENP , TYPE ,  LINE "    '20110711 ソート追加
 
         ''
@@ -2465,7 +2453,6 @@ Public Class mFrmH0806MTA
     ''' error message and adds nothing.
     ''' </summary>
     Private Sub sub前残高取得()
-        Dim intCnt As Integer
 
         With gFrm買掛売掛明細
             .subPara_new()
@@ -2537,7 +2524,6 @@ Public Class mFrmH0806MTA
     ''' each result row into a TYPE 2 row.
     ''' </summary>
     Private Sub sub伝票合計取得()
-        Dim intCnt As Integer
 
         With gFrm買掛売掛明細
             .subPara_new()
@@ -2690,7 +2676,6 @@ Public Class mFrmH0806MTA
     ''' a TYPE 1 row.
     ''' </summary>
     Private Sub sub伝票明細取得()
-        Dim intCnt As Integer
 
         With gFrm買掛売掛明細
             .subPara_new()
@@ -3128,12 +3113,9 @@ Public Class mFrmH0806MTA
     Private Sub sub対象仕入先条件取得(ByVal intMax As Integer)
         'RB_条件１の設定アセスメント対応
         Dim inti As Integer
-        Dim intJ As Integer
         Dim intSimeDate_S As Integer, intSimeDate_E As Integer
         Dim intSime As Integer, intKei As Integer
         Dim intSime_Date_Idx As Integer
-        Dim intCD10 As Integer
-        Dim intSaveKEI As Integer
 
         intKei = CInt(gFrmプリント範囲.txtレポートFrom.Text)
         intSimeDate_S = CInt(Replace(gFrmプリント範囲.txt日付From.Text, "/", ""))
